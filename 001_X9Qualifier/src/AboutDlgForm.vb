@@ -5,7 +5,7 @@ Public Class AboutDlgForm
     End Sub
 
     Private Sub AboutOK_Click(sender As Object, e As EventArgs) Handles AboutOK.Click
-        ActiveForm.Close()
+        Me.Close()
     End Sub
 
     Private Sub AboutDlgForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
