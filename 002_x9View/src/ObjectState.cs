@@ -31,12 +31,12 @@ namespace x9View
 		}
 
 		/// <summary>
-		/// The state only moves toward worse: NotDefined or Valid accept any new state, Warning can
+		/// The state only moves toward worse: Undefined or Valid accept any new state, Warning can
 		/// only become Error, and Error never changes. Reset is the only way back.
 		/// </summary>
 		public void Set(eObjectState newState)
 		{
-			if ((m_state == eObjectState.NotDefined) ||
+			if ((m_state == eObjectState.Undefined) ||
 				(m_state == eObjectState.Valid))
 				m_state = newState;
 			else if ((m_state == eObjectState.Warning) &&

@@ -198,7 +198,7 @@ namespace x9View
             isValidated = new int[11][];
 
             // Null validations
-            isValidated[(int)StandardsVersion.NotDefined] = new int[0];
+            isValidated[(int)StandardsVersion.Unsupported] = new int[0];
 
             // Normal
             isValidated[(int)StandardsVersion.Normal_937] = new int[7] { Field.MANDATORY,
@@ -339,7 +339,7 @@ namespace x9View
                     break;
             }
 
-            // Support is decided only by whether a layout was chosen; NotDefined and any other
+            // Support is decided only by whether a layout was chosen; Unsupported and any other
             // value fall to the default branch and report unsupported.
             return (parameters != null);
         }

@@ -1,0 +1,11 @@
+using System;
+
+namespace x9View
+{
+	/// <summary>
+	/// The parameters of the RecordDeleted event (RecordDeletedEventHandler).
+	/// </summary>
+	public class RecordDeletedEventArgs : EventArgs
+	{
+	}
+}

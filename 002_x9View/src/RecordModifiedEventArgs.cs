@@ -1,0 +1,11 @@
+using System;
+
+namespace x9View
+{
+	/// <summary>
+	/// The parameters of the RecordModified event (RecordModifiedEventHandler).
+	/// </summary>
+	public class RecordModifiedEventArgs : EventArgs
+	{
+	}
+}
