@@ -123,9 +123,8 @@ namespace x9View
 								state = _start_;
 							}
 						}
-						// Reaching the end while still inside a group means the ')' is missing,
-						// even when the last char was the closing one.
-						if (++step==exp.Length) throw new FormatException(") expected");
+						// Reaching the end while still inside a group means the ')' is missing.
+						if (++step==exp.Length && state==_paren_) throw new FormatException(") expected");
 						break;
 						
 					case _quot_:
