@@ -15,9 +15,10 @@ Friend Class vbax9globals
     Public g_defaultSettings As Integer = 0
 
     ''' <summary>
-    ''' Appends the message as one line to X9Qualifier.log in g_ax9workingDir.
+    ''' Appends the message as one line to X9Qualifier.log in g_ax9workingDir, made when missing.
     ''' </summary>
     Public Sub logMessage(ByVal message As String)
+        System.IO.Directory.CreateDirectory(g_ax9workingDir)
         System.IO.File.AppendAllText(System.IO.Path.Combine(g_ax9workingDir, "X9Qualifier.log"), message + Environment.NewLine)
     End Sub
 End Class

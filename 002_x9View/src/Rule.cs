@@ -189,6 +189,7 @@ namespace x9View
 							int r,f;
 							if (!(int.TryParse(recnum, out r)) || !(int.TryParse(exp.Substring(start,step-start), out f))) throw new FormatException("invalid rec,fld pair");
 							Add(level, stack, new Element(r, f, idx));
+							idx = '0';
 							state=_start_;
 						}
 						break;
@@ -384,8 +385,8 @@ namespace x9View
 			foreach (x9EnumerableObject o in components)
 			{
 				BaseRecord br = o as BaseRecord;
-				// field must be at least 1 and below FieldCount; other values never match.
-				if (br != null && br.RecordNumber == record && field >= 1 && field < br.FieldCount)
+				// field must be from 1 to FieldCount; other values never match.
+				if (br != null && br.RecordNumber == record && field >= 1 && field <= br.FieldCount)
 				{
 					fd = br[field - 1];
 					if (idx == '0')

@@ -514,7 +514,7 @@ namespace x9View
 
 							// The box now owns these bundles, so they stop counting as the cash
 							// letter's direct bundles.
-							components.RemoveRange(startBun, cntBun);
+							components.RemoveRange(startBun + 1, cntBun);
 
 							 m_bundleCount.CalculatedValue -= cntBun;
 

@@ -281,9 +281,9 @@ namespace x9View
 					int diffCredit = 0;
 					int diffDebit = 0;
 
-					// An item count moves between credit and debit only when the indicator itself
-					// changed. A pure amount change adjusts the amounts alone.
-					if (usageIndicatorUsed != this.RecordUsageIndicator)
+					// An item count moves between credit and debit only when the item changed side.
+					// A pure amount change adjusts the amounts alone.
+					if ((usageIndicatorUsed == 9) != (this.RecordUsageIndicator == 9))
 					{
 						if (this.RecordUsageIndicator == 9)
 						{

@@ -124,10 +124,12 @@ namespace x9View.Tests
 			x9CreditItem credit = file.Items.OfType<x9CreditItem>().Single();
 
 			credit.Header[(int)Record61.fieldPositionLookup.ItemAmount].Text = "900";
+			credit.Header[(int)Record61.fieldPositionLookup.RecordUsageIndicator].Text = "4";
 			credit.DoUpdate();
 
 			Assert.Equal(900, file.CashLetters[0].Bundles[0].CreditAmount.CalculatedValue);
 			Assert.Equal(900, file.CashLetters[0].CreditAmount.CalculatedValue);
+			Assert.Equal(new[] { 1, 1 }, new[] { file.CashLetters[0].Bundles[0].CreditItems.CalculatedValue, file.CashLetters[0].Bundles[0].DebitItems.CalculatedValue });
 			Assert.Equal(1000, file.TotalAmount.CalculatedValue);
 			Assert.True(credit.IsModified);
 			ac = new AnalyzeContext();
@@ -170,6 +172,22 @@ namespace x9View.Tests
 			Assert.Empty(ac.LogItems);
 			Assert.Equal(6500, updated.TotalAmount.CalculatedValue);
 			updated.Close();
+			file.Close();
+		}
+
+		[Fact]
+		public void Parse_BoxSummary_TakesTheBundlesBeforeIt_AndSavesBackUnchanged()
+		{
+			var recs = X9Writer.Build(new long[] { 1000 });
+			recs.Insert(X9Writer.Find(recs, "90"), "75011000015001000100000001" + "00000000001000".PadRight(54));
+			string src = X9Writer.Write(recs);
+			x9File file = Open(recs);
+			string saved = X9Writer.NewPath();
+
+			file.Save(saved, new SaveContext());
+
+			Assert.Empty(file.CashLetters[0].Bundles);
+			Assert.Equal(File.ReadAllBytes(src), File.ReadAllBytes(saved));
 			file.Close();
 		}
 

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using x9View;
 using Xunit;
 
@@ -25,6 +26,10 @@ namespace x9View.Tests
 			Assert.True(rule.IsMatch(records));
 			Assert.True(rule.ParseRule("10,2=\"03\" | (90,4<4000)"));
 			Assert.True(rule.IsMatch(records));
+
+			var checks = file.Items.Cast<x9Item>().Select(i => i.Header).ToList();
+			Assert.True(rule.ParseRule("25[n],7=2500 & 25,7=1000 & 25,15=\"B\""));
+			Assert.True(rule.IsMatch(checks));
 			file.Close();
 		}
 
