@@ -50,10 +50,6 @@ namespace x9View
 		{
 			get { return GetValue((int)fieldPositionLookup.ItemAmount); }
 		}
-		public FieldData ItemAmountField
-		{
-			get { return GetFieldData((int)fieldPositionLookup.ItemAmount); }
-		}
 		public string ECEInstitutionItemSequenceNumber
 		{
 			get { return GetValue((int)fieldPositionLookup.ECEInstitutionItemSequenceNumber); }

@@ -13,11 +13,6 @@ namespace x9View
 		{
 		}
 
-		public override string Name
-		{
-			get { return "Account Totals"; }
-		}
-
 		public override void Parse(RecordArrayList recList, ref int idx, ArrayList itemList, ParseContext parseContext)
 		{
 			Header = recList[idx];

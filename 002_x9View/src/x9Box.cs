@@ -35,21 +35,6 @@ namespace x9View
 			}
 		}
 
-		public override bool IsRemovable
-		{
-			get { return true; }
-		}
-
-		public override bool IsActionable
-		{
-			get { return true; }
-		}
-
-		public override string Name
-		{
-			get { return string.Format("Box {0}", Index.ToString()); }
-		}
-
 		/// <summary>
 		/// Takes the bundle into the box.
 		/// </summary>

@@ -87,21 +87,6 @@ namespace x9View
 			get { return this.BundleControl; }
 		}
 
-		public override bool IsRemovable
-		{
-			get { return true; }
-		}
-
-		public override bool IsActionable
-		{
-			get { return true; }
-		}
-
-		public override string Name
-		{
-			get { return string.Format("Bundle {0} - {1}", Index.ToString(), ID); }
-		}
-
 		public override void ReIndex(ParseContext pc)
 		{
 			this.Index = pc.BundleIndex;

@@ -50,11 +50,6 @@ namespace x9View
 			get { return (m_imageData != null) ? m_imageData.ImageData : null; }
 		}
 
-		public override string Name
-		{
-			get { return string.Format("{0} View", Side.ToString()); }
-		}
-
 		public override void Parse(RecordArrayList recList, ref int idx, ArrayList itemList, ParseContext parseContext)
 		{
 			Header = recList[idx++];

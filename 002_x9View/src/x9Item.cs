@@ -65,24 +65,9 @@ namespace x9View
 			get { return calcImageCount; }
 		}
 
-		public override bool IsRemovable
-		{
-			get { return true; }
-		}
-
-		public override bool IsActionable
-		{
-			get { return true; }
-		}
-
 		public virtual string ID
 		{
 			get { return ((Record25)detail).ECEInstitutionItemSequenceNumber.Trim(); }
-		}
-
-		public override string Name
-		{
-			get { return string.Format("Item {0} - {1}", Index.ToString(), ID); }
 		}
 
 		/// <summary>
