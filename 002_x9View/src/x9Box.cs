@@ -71,25 +71,6 @@ namespace x9View
 			}
 		}
 
-		public override bool IsSelected
-		{
-			set
-			{
-				if (!this.IsDeleted)
-				{
-					base.IsSelected = value;
-					foreach (x9EnumerableObject child in components)
-					{
-						x9Obj chld = child as x9Obj;
-						if (chld != null)
-						{
-							chld.IsSelected = value;
-						}
-					}
-				}
-			}
-		}
-
 		/// <summary>
 		/// Counts the box's bundles and passes the rest up; the cash letter does not count them.
 		/// </summary>

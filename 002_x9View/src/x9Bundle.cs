@@ -274,26 +274,6 @@ namespace x9View
 			base.Write(wrt, fsRead, saveContext);
 		}
 
-		public override bool IsSelected
-		{
-			// Selection spreads to every item. A deleted bundle ignores selection changes.
-			set
-			{
-				if (!this.IsDeleted)
-				{
-					base.IsSelected = value;
-					foreach (x9EnumerableObject child in components)
-					{
-						x9Obj chld = child as x9Obj;
-						if (chld != null)
-						{
-							chld.IsSelected = value;
-						}
-					}
-				}
-			}
-		}
-
 		public override void ModifyTotals(int cashLetters, int bundles, int creditItems, long creditAmount,
 			int debitItems, long debitAmount, long micrAmount, int images, int records)
 		{

@@ -135,10 +135,27 @@ namespace x9View
 			set { isDeleted = value; }
 		}
 
+		/// <summary>
+		/// Selection spreads to every child object. A deleted object ignores selection changes.
+		/// </summary>
 		public virtual bool IsSelected
 		{
 			get { return m_isSelected; }
-			set { m_isSelected = value; }
+			set
+			{
+				if (!this.IsDeleted)
+				{
+					m_isSelected = value;
+					foreach (x9EnumerableObject child in components)
+					{
+						x9Obj chld = child as x9Obj;
+						if (chld != null)
+						{
+							chld.IsSelected = value;
+						}
+					}
+				}
+			}
 		}
 
 		public virtual bool HasSelectedChildren
