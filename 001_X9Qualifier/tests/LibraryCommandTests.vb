@@ -99,6 +99,17 @@ Public Class LibraryCommandTests
     End Sub
 
     <Fact>
+    Public Sub TestFileFailsABundleWhoseTotalAloneIsOff()
+        Using j As New Job()
+            Dim src As String = j.X9("day.x9", New X9FileWriter With {.Ebcdic = True, .UnbalancedBundle = True})
+            Assert.Equal(152, j.Run("TestFile", src))
+            Assert.Contains("Fail - file is not balanced.", j.Log())
+            Assert.Contains("Bundle 1: item amounts 6000, record 70 total 000000006001: not balanced", j.Log())
+            Assert.Contains("Cash letter 1: item amounts 6000, record 90 total 00000000006000: balanced", j.Log())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TestBadCharactersFindsNul()
         Using j As New Job()
             Dim src As String = j.X9("day.x9", New X9FileWriter With {.BadCharItem = 2})
@@ -198,6 +209,24 @@ Public Class LibraryCommandTests
             Assert.Single(File.ReadAllLines(Path.Combine(j.Work, "day.x9.lst.txt")))
             Assert.Equal(Bytes(New X9FileWriter With {.Ebcdic = True}), File.ReadAllBytes(dest))
             Assert.Contains("Record 7: check digit set to 5", j.CopiedLog(src))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CorrectMICRRunAgainOnTheSameNameWorksFromTheNewPickList()
+        Using j As New Job()
+            Dim dest As String = Path.Combine(j.Results, "out.x9")
+            Dim copy As String = Path.Combine(j.Work, "day.x9.lst.txt")
+            Dim src As String = j.X9("day.x9", New X9FileWriter With {.Ebcdic = True, .BadCheckDigitItem = 2})
+            Assert.Equal(0, j.Run("CorrectMICR", src, dest))
+            Assert.StartsWith("7" + vbTab, File.ReadAllLines(copy).Single())
+            j.X9("day.x9", New X9FileWriter With {.Ebcdic = True, .BadCheckDigitItem = 1})
+            Assert.Equal(0, j.Run("CorrectMICR", src, dest))
+            Assert.StartsWith("4" + vbTab, File.ReadAllLines(copy).Single())
+            Assert.Equal(Bytes(New X9FileWriter With {.Ebcdic = True}), File.ReadAllBytes(dest))
+            j.X9("day.x9", New X9FileWriter With {.Ebcdic = True})
+            Assert.Equal(0, j.Run("CorrectMICR", src, dest))
+            Assert.False(File.Exists(copy))
         End Using
     End Sub
 

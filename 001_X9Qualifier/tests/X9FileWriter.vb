@@ -15,8 +15,10 @@ Public Class X9FileWriter
     Public BadCheckDigitItem As Integer
     ''' <summary>Item written without its 50/52 image records; 0 for none.</summary>
     Public NoImageItem As Integer
-    ''' <summary>Makes the 90 and 99 totals one cent more than the items add up to.</summary>
+    ''' <summary>Makes the 70, 90 and 99 totals one cent more than the items add up to.</summary>
     Public Unbalanced As Boolean
+    ''' <summary>Makes the 70 Bundle Total Amount alone one cent more.</summary>
+    Public UnbalancedBundle As Boolean
     ''' <summary>The 01 record's standard level.</summary>
     Public StandardLevel As String = "03"
 
@@ -55,7 +57,7 @@ Public Class X9FileWriter
             Next
             Dim images As Integer = If(NoImageItem > 0, Items - 1, Items)
             If Unbalanced Then total += 1
-            put("70" + Items.ToString("D4") + total.ToString("D12") + total.ToString("D12") + images.ToString("D5") + Space(45), Nothing)
+            put("70" + Items.ToString("D4") + (total + If(UnbalancedBundle, 1, 0)).ToString("D12") + total.ToString("D12") + images.ToString("D5") + Space(45), Nothing)
             put("90" + "000001" + Items.ToString("D8") + total.ToString("D14") + images.ToString("D9") + "ECE BANK".PadRight(18) + "20240102" + Space(15), Nothing)
             put("99" + "000001" + (records + 1).ToString("D8") + Items.ToString("D8") + total.ToString("D16") + "CONTACT".PadRight(14) + "5550100000" + Space(16), Nothing)
         End Using

@@ -44,7 +44,7 @@ Namespace MelsaRia.X9Lib
             f = file
             options = testOptions
             Dim prev As String = ""
-            Dim letterAmount, value As Long
+            Dim letterAmount, bundleAmount, value As Long
             For Each r In f.Records
                 Dim bad As List(Of Integer) = f.BadChars(r)
                 If bad.Count > 0 Then
@@ -75,10 +75,12 @@ Namespace MelsaRia.X9Lib
                         letterAmount = 0
                     Case "20"
                         Bundles += 1
+                        bundleAmount = 0
                     Case "25"
                         f.TryNumber(r, 47, 10, value)
                         Amount += value
                         letterAmount += value
+                        bundleAmount += value
                         If Tests(TTP_MICRMISMATCH) And CheckDigit(f.Text(r, 18, 8)).ToString() <> f.Text(r, 26, 1) Then Add(r, "MICR routing check digit fails")
                     Case "52"
                         If r.ImageLength > 0 Then
@@ -86,6 +88,8 @@ Namespace MelsaRia.X9Lib
                             itemHasImage = True
                             If (Tests(TTP_NOTTIFF) Or Tests(TTP_DECOMPRESSION)) And Not r.IsTiff() Then Add(r, "image is not a TIFF")
                         End If
+                    Case "70"
+                        Compare(r, "Bundle " & Bundles, bundleAmount, 6, 12)
                     Case "90"
                         Compare(r, "Cash letter " & CashLetters, letterAmount, 16, 14)
                     Case "99"

@@ -19,7 +19,15 @@ Namespace MelsaRia.X9Lib
         Public Property DepositSlipAsPCSize As Boolean Implements IX9qLib.DepositSlipAsPCSize
         Public Property WorkingDirectory As String Implements IX9qLib.WorkingDirectory
         Public Property DestinationFile As String Implements IX9qLib.DestinationFile
+        ''' <summary>Handed back in this system's form: the path it was given with the system's directory separator.</summary>
         Public Property PickFile As String Implements IX9qLib.PickFile
+            Get
+                Return pickFileName?.Replace("\"c, Path.DirectorySeparatorChar)
+            End Get
+            Set(value As String)
+                pickFileName = value
+            End Set
+        End Property
         Public Property ReportFile As String Implements IX9qLib.ReportFile
         Public Property AnalysisFile As String Implements IX9qLib.AnalysisFile
         Public Property AuxillaryFile As String Implements IX9qLib.AuxillaryFile
@@ -37,6 +45,7 @@ Namespace MelsaRia.X9Lib
         Private compressionSize, spots As Integer()
         Private confidence, darkness, dimensions, pcDimensions, corners, skew As Double()
         Private typeByteOrder, typeCharType As Integer
+        Private pickFileName As String
 
         Public Sub SetQACompressionSizeParams(minFront As Integer, maxFront As Integer, minBack As Integer, maxBack As Integer) Implements IX9qLib.SetQACompressionSizeParams
             compressionSize = {minFront, maxFront, minBack, maxBack}
