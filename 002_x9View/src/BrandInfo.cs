@@ -106,7 +106,7 @@ namespace x9View
                 try {
                     // Image values are file names relative to the program directory; a file that
                     // fails to load leaves the default image in place.
-                    string path = AppSettings.GetAppPath() + "\\" + sVal;
+                    string path = Path.Combine(AppSettings.GetAppPath(), sVal);
                     retImage = Image.FromFile(path);
                 } catch (Exception e) {
                     string s = e.Message;

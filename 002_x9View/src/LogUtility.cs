@@ -135,10 +135,12 @@ namespace x9View
 
 		private void WriteMessages()
 		{
-			while ( !exitThread )
+			bool exiting = false;
+			while ( !exiting )
 			{
-				// The whole queue is drained before exitThread is checked again, so messages
-				// queued before Stop are written.
+				// exitThread is read before the queue is drained, so messages queued before Stop
+				// are written.
+				exiting = exitThread;
 				while ( syncQ.Count > 0 )
 				{
 					// write something...
@@ -146,31 +148,35 @@ namespace x9View
 					Write(message);
 				}
 				// wait a little...
-				Thread.Sleep(100);
+				if ( !exiting ) Thread.Sleep(100);
 			}
 		}
 	}
 
 
 	/// <summary>
-	/// Logger selected for file output; messages are discarded.
+	/// Logger selected for file output; each message is appended to the file at its path.
 	/// </summary>
 
 	class FileLog : Log
 	{
+		private string path;
+
 		// construct a logger based on a filePath
 
 		public FileLog(string path)
 		{
+			this.path = path;
 		}
 
 		public override void Write(string message)
 		{
+			File.AppendAllText(path, message + Environment.NewLine);
 		}
 	}
 
 	/// <summary>
-	/// Logger selected for debug output; messages are discarded.
+	/// Logger selected for debug output; each message goes to the debug output.
 	/// </summary>
 
 	class DebugLog : Log
@@ -185,6 +191,7 @@ namespace x9View
 
 		public override void Write(string message)
 		{
+			Debug.WriteLine(message);
 		}
 	}
 

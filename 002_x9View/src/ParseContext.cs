@@ -17,6 +17,7 @@ namespace x9View
 		private int m_recordsProcessed = 0;
 
 		private ProgressCallback m_callback = null;
+		private bool m_cancelled = false;
 		private object m_userContext = null;
 
 		public ParseContext()
@@ -94,7 +95,8 @@ namespace x9View
 		}
 
 		/// <summary>
-		/// Reports progress; throws CancelException when the callback cancels.
+		/// Reports progress; throws CancelException when the callback cancels, and again at every
+		/// later report, so that a cancel caught on the way still ends the parse.
 		/// </summary>
 		public int RecordsProcessed
 		{
@@ -102,15 +104,14 @@ namespace x9View
 			set
 			{
 				m_recordsProcessed = value;
-				if (m_callback != null)
+				if (m_callback != null && !m_cancelled)
 				{
-					bool doCancel;
 					int percent = (m_totalRecords > 0) ? (int)Math.Min(100, (long)value * 100 / m_totalRecords) : 100;
-					m_callback(percent, value, m_userContext, out doCancel);
-					if (doCancel)
-					{
-						throw new CancelException("Parsing cancelled");
-					}
+					m_callback(percent, value, m_userContext, out m_cancelled);
+				}
+				if (m_cancelled)
+				{
+					throw new CancelException("Parsing cancelled");
 				}
 			}
 		}

@@ -264,7 +264,8 @@ namespace x9View
 			}
 
 			// Comparisons take their neighbours as operands; logic ops bind only when both
-			// neighbours are already comparisons or logic ops. The pass restarts after each bind
+			// neighbours are already expressions, and after a negation has taken the left one; a
+			// negation takes the expression that follows it. The pass restarts after each bind
 			// until nothing changes.
 			bool fin = false;
 			while (!fin)
@@ -305,11 +306,11 @@ namespace x9View
 							Operand r = (i > 0) ? stack[i-1] : null;
 							if (l == null)
 								throw new FormatException("l-value required");
-							else if (l.GetType() == typeof(Comparison) || l.GetType() == typeof(LogicOp))
+							else if (l.IsExpression && !(i < stack.Count - 2 && stack[i+2] is UnaryExpression && ((UnaryExpression)stack[i+2]).L == null))
 							{
 								if (r == null)
 									throw new FormatException("r-value required");
-								else if (r.GetType() == typeof(Comparison) || r.GetType() == typeof(LogicOp))
+								else if (r.IsExpression)
 								{
 									c.L = l;
 									stack.Remove(l);
@@ -320,6 +321,16 @@ namespace x9View
 								}
 							}
 						}
+					}
+					else if (stack[i] is UnaryExpression && ((UnaryExpression)stack[i]).L == null)
+					{
+						Operand r = (i > 0) ? stack[i-1] : null;
+						if (r == null || !r.IsExpression)
+							throw new FormatException("r-value required");
+						((UnaryExpression)stack[i]).L = r;
+						stack.Remove(r);
+						fin=false;
+						break;
 					}
 				}
 			}

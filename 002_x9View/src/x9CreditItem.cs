@@ -143,6 +143,7 @@ namespace x9View
 					case 20: 
 					case 25: 
 					case 31: 
+					case 61: 
 					case 40: 
 					case 41: 
 					case 75: 
@@ -241,14 +242,14 @@ namespace x9View
 					if (parent != null)
 					{
 						// Deleting subtracts the item's counts and amounts, and restoring adds
-						// them back. Only the side whose stored amount is non-zero has its item
-						// count adjusted.
+						// them back. Only the side the item was counted on, by its usage indicator,
+						// has its item count adjusted.
 						int factor = (isDeleted) ? (-1) : 1;
 						parent.ModifyTotals(0,
 							0,
-							(creditAmountUsed != 0) ? factor : 0,
+							(usageIndicatorUsed != 9) ? factor : 0,
 							creditAmountUsed*factor,
-							(debitAmountUsed != 0) ? factor : 0, 
+							(usageIndicatorUsed == 9) ? factor : 0, 
 							debitAmountUsed*factor,
 							0,
 							calcImageCount*factor,

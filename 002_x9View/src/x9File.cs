@@ -162,8 +162,11 @@ namespace x9View
 		/// </summary>
 		public void Save(string fileName, SaveContext saveContext)
 		{
-			using (FileStream fs = new FileStream(fileName, FileMode.Create, FileAccess.Write, FileShare.None))
+			// Not FileMode.Create: Mono truncates before it refuses a file that is open, such as this
+			// one; the file is emptied only once it could be opened.
+			using (FileStream fs = new FileStream(fileName, FileMode.OpenOrCreate, FileAccess.Write, FileShare.None))
 			{
+				fs.SetLength(0);
 				MyBinaryWriter wrt = new MyBinaryWriter(fs, m_ebcdic);
 				Write(wrt, m_fileStream, saveContext);
 				wrt.Flush();

@@ -114,6 +114,47 @@ namespace x9View.Tests
 		}
 
 		[Fact]
+		public void Parse_TwoCreditsInARowWithoutViews_AreSeparateItems()
+		{
+			var recs = X9Writer.Build(new long[] { 1000 }, new long[] { 700, 300 });
+			recs.RemoveAll(r => r.StartsWith("50") || r.StartsWith("52"));
+			string check = recs[X9Writer.Find(recs, "25")];
+			recs.Remove(check);
+			recs.Insert(X9Writer.Find(recs, "70"), check);
+			x9File file = Open(recs);
+
+			Assert.Equal(new[] { "000000000000002", "000000000000003", "000000000000001" }, file.Items.Cast<x9Item>().Select(i => i.ID));
+			Assert.Equal(3, file.CashLetters[0].Bundles[0].ItemCount.CalculatedValue);
+			file.Close();
+		}
+
+		[Fact]
+		public void DeleteAndRestoreZeroAmountCredit_MovesItemCounts()
+		{
+			x9File file = Open(X9Writer.Build(new long[] { 1000 }, new long[] { 0 }));
+			x9CashLetter cl = file.CashLetters[0];
+			x9CreditItem credit = file.Items.OfType<x9CreditItem>().Single();
+
+			credit.IsDeleted = true;
+			Assert.Equal(new[] { 1, 1, 1 }, new[] { cl.Bundles[0].ItemCount.CalculatedValue, cl.ItemCount.CalculatedValue, file.ItemCount.CalculatedValue });
+			credit.IsDeleted = false;
+			Assert.Equal(new[] { 2, 2, 2 }, new[] { cl.Bundles[0].ItemCount.CalculatedValue, cl.ItemCount.CalculatedValue, file.ItemCount.CalculatedValue });
+			file.Close();
+		}
+
+		[Fact]
+		public void Open_CancelledAtTheFirstProgressCall_Throws()
+		{
+			int calls = 0;
+			var pc = new ParseContext((int percent, int records, object user, out bool cancel) => cancel = ++calls == 1, null);
+			var file = new x9File(StandardsVersion.Normal_937);
+
+			Assert.Throws<CancelException>(() => file.Open(X9Writer.Write(X9Writer.Build(new long[] { 1000, 2500 })), pc));
+			Assert.Equal(1, calls);
+			file.Close();
+		}
+
+		[Fact]
 		public void UpdateCreditItemAmount_MovesCreditTotals_AndAnalyzeSeesControlsDisagree()
 		{
 			ParseContext pc;
@@ -172,6 +213,21 @@ namespace x9View.Tests
 			Assert.Empty(ac.LogItems);
 			Assert.Equal(6500, updated.TotalAmount.CalculatedValue);
 			updated.Close();
+			file.Close();
+		}
+
+		[Fact]
+		public void Save_OntoTheOpenFileIsRefusedOrWhole_AndOntoALongerFileReplacesIt()
+		{
+			string src = X9Writer.Write(X9Writer.Build(new long[] { 1000 }));
+			byte[] before = File.ReadAllBytes(src);
+			x9File file = X9Writer.Open(src, out ParseContext pc, out AnalyzeContext ac);
+
+			try { file.Save(src, new SaveContext()); } catch (IOException) { }
+			Assert.Equal(before, File.ReadAllBytes(src));
+			string longer = X9Writer.Write(X9Writer.Build(new long[] { 1000, 2500, 4000 }));
+			file.Save(longer, new SaveContext());
+			Assert.Equal(before, File.ReadAllBytes(longer));
 			file.Close();
 		}
 

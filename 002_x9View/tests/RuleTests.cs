@@ -33,7 +33,31 @@ namespace x9View.Tests
 			file.Close();
 		}
 
+		[Fact]
+		public void Rule_NegationTakesTheExpressionAfterIt()
+		{
+			var rule = new Rule();
+			foreach (string id in new[] { "CL000001", "CL000002" })
+			{
+				ParseContext pc;
+				AnalyzeContext ac;
+				x9File file = X9Writer.Open(X9Writer.Write(X9Writer.Set(X9Writer.Build(new long[] { 1000 }), "10", 44, id)), out pc, out ac);
+				var records = new List<BaseRecord> { file.CashLetters[0].Header };
+				bool other = id != "CL000002";
+
+				Assert.True(rule.ParseRule("~(10,10=\"CL000002\")"));
+				Assert.Equal(other, rule.IsMatch(records));
+				Assert.True(rule.ParseRule("10,2=\"01\" & ~(10,10=\"CL000002\")"));
+				Assert.Equal(other, rule.IsMatch(records));
+				// Negation binds before '&': (~a) & false never matches.
+				Assert.True(rule.ParseRule("~10,10=\"CL000002\" & 10,2=\"03\""));
+				Assert.False(rule.IsMatch(records));
+				file.Close();
+			}
+		}
+
 		[Theory]
+		[InlineData("~")]
 		[InlineData("10,2=\"01")]
 		[InlineData("(10,2=\"01\"")]
 		[InlineData(")")]

@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 using Microsoft.Win32;
 using x9View;
@@ -22,6 +23,26 @@ namespace x9View.Tests
 			Assert.Equal("x9View", brand.GetBrandSetting("title", "none"));
 			Assert.Equal("X9 image cash letter file viewer", brand.GetBrandSetting("description"));
 			Assert.Null(brand.GetBrandSetting("nosuchkey"));
+		}
+
+		[Fact]
+		public void BrandImage_IsLoadedFromBesideTheProgram()
+		{
+			string brandFile = System.IO.Path.Combine(AppSettings.GetAppPath(), "BrandInfo.xml");
+			string shipped = System.IO.File.ReadAllText(brandFile);
+			try
+			{
+				using (var bmp = new Bitmap(3, 2))
+					bmp.Save(System.IO.Path.Combine(AppSettings.GetAppPath(), "logo.png"), System.Drawing.Imaging.ImageFormat.Png);
+				System.IO.File.WriteAllText(brandFile, shipped.Replace("</title>", "</title><logo>logo.png</logo>"));
+
+				Image logo = new BrandInfo().GetBrandSetting("logo", (Image)null);
+				Assert.Equal(new Size(3, 2), logo.Size);
+			}
+			finally
+			{
+				System.IO.File.WriteAllText(brandFile, shipped);
+			}
 		}
 
 		[Fact]
@@ -53,14 +74,41 @@ namespace x9View.Tests
 		}
 
 		[Fact]
-		public void Log_StartPrintStop()
+		public void Log_StartPrintStop_WritesToTheDebugOutput()
 		{
-			Log.Print("{0}", "not started");
-			Log.Start(LogType.Debug);
-			Log.Print("{0} {1}", "started", 1);
-			Assert.Throws<FormatException>(() => Log.Print("{1}", "bad format"));
+			var debug = new System.IO.StringWriter();
+			var listener = new System.Diagnostics.TextWriterTraceListener(debug);
+			System.Diagnostics.Debug.Listeners.Add(listener);
+			try
+			{
+				Log.Print("{0}", "not started");
+				Log.Start(LogType.Debug);
+				Log.Print("{0} {1}", "started", 1);
+				Assert.Throws<FormatException>(() => Log.Print("{1}", "bad format"));
+				Log.Stop();
+				Log.Print("{0}", "stopped");
+			}
+			finally
+			{
+				System.Diagnostics.Debug.Listeners.Remove(listener);
+			}
+			Assert.Equal("started 1" + Environment.NewLine, debug.ToString());
+		}
+
+		[Fact]
+		public void FileLog_AppendsEveryMessageQueuedBeforeStop()
+		{
+			string path = System.IO.Path.GetTempFileName();
+			System.IO.File.WriteAllText(path, "before" + Environment.NewLine);
+			Log.Start(LogType.File, path);
+			Log.Print("{0}", "one");
+			Log.Print("{0}", "two");
+			Log.LogException(new InvalidOperationException("three"));
 			Log.Stop();
-			Log.Print("{1}", "stopped");
+
+			string[] lines = System.IO.File.ReadAllLines(path);
+			System.IO.File.Delete(path);
+			Assert.Equal(new[] { "before", "one", "two", "", "Exception ---", "three" }, lines.Take(6));
 		}
 	}
 }
