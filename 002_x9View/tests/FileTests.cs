@@ -221,7 +221,9 @@ namespace x9View.Tests
 		{
 			string src = X9Writer.Write(X9Writer.Build(new long[] { 1000 }));
 			byte[] before = File.ReadAllBytes(src);
-			x9File file = X9Writer.Open(src, out ParseContext pc, out AnalyzeContext ac);
+			ParseContext pc;
+			AnalyzeContext ac;
+			x9File file = X9Writer.Open(src, out pc, out ac);
 
 			try { file.Save(src, new SaveContext()); } catch (IOException) { }
 			Assert.Equal(before, File.ReadAllBytes(src));
