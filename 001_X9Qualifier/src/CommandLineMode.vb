@@ -881,7 +881,7 @@ Friend Class CommandLineMode
 
             'Set bundleLimit
             Try
-                bundleLimit = Convert.ToInt32(cl_T_BundleLimit)
+                bundleLimit = Integer.Parse(cl_T_BundleLimit)
             Catch
                 bundleLimit = 5
                 '"Value was not supplied Integer 5 default
@@ -1493,8 +1493,9 @@ Friend Class CommandLineMode
             VBG.logMessage(mes)
         Catch ex As Exception
             ' Anything thrown outside the dispatch, such as during argument parsing or path setup,
-            ' ends here, and only the exception message is logged.
+            ' ends here: the exception message is logged and the exit code is 5000.
             VBG.logMessage("Inernal error. " + ex.Message)
+            returncode = 5000
         End Try
 
         'Return exit code
@@ -1532,11 +1533,11 @@ Friend Class CommandLineMode
         cl_T_RepairMaxImageSize = FIO.s_RepairMaxImageSize
         cl_T_RepairThreshold = FIO.s_RepairThreshold
 
-        cl_T_DimMinWidth = FIO.s_DimMinHeight
+        cl_T_DimMinWidth = FIO.s_DimMinWidth
         cl_T_DimMaxWidth = FIO.s_DimMaxWidth
         cl_T_DimMinHeight = FIO.s_DimMinHeight
         cl_T_DimMaxHeight = FIO.s_DimMaxHeight
-        cl_T_PCDimMinWidth = FIO.s_PCDimMinHeight
+        cl_T_PCDimMinWidth = FIO.s_PCDimMinWidth
         cl_T_PCDimMaxWidth = FIO.s_PCDimMaxWidth
         cl_T_PCDimMinHeight = FIO.s_PCDimMinHeight
         cl_T_PCDimMaxHeight = FIO.s_PCDimMaxHeight

@@ -75,6 +75,14 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub EmptyArgumentEndsWithError5000()
+        Using q As New QualifierRunner()
+            Assert.Equal(QualifierRunner.Low8(5000), q.Run("Clean", ""))
+            Assert.Contains("Inernal error.", q.ReadLog())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MissingAlternateIniEnds5000BeforeLogging()
         Using q As New QualifierRunner()
             Dim w As String = q.NewDir("work")
