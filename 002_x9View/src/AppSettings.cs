@@ -84,7 +84,7 @@ namespace x9View
                 if (filename != null && filename.Length > 0)
                     System.Diagnostics.Process.Start(filename);
             } catch (Exception e) {
-                string s = e.Message;
+                Log.LogException(e);
             }
         }
 

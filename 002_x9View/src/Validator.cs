@@ -160,10 +160,10 @@ namespace x9View
         static eObjectState Validate_TTTTAAAAC(string s)
         {
             eObjectState result = eObjectState.Error;
-            if (s.Length == 9 && s[5] != '-' && s[4] != '-' && s[0] != ' ' &&
+            if (s.Length == 9 && (s[5] == '-' || s[4] == '-' || s[0] == ' ' ||
                 ((s[0] - '0') * 3 + (s[1] - '0') * 7 + (s[2] - '0') +
                  (s[3] - '0') * 3 + (s[4] - '0') * 7 + (s[5] - '0') +
-                 (s[6] - '0') * 3 + (s[7] - '0') * 7 + (s[8] - '0')) % 10 == 0)
+                 (s[6] - '0') * 3 + (s[7] - '0') * 7 + (s[8] - '0')) % 10 == 0))
                 result = eObjectState.Valid;
 
             return result;
@@ -216,7 +216,7 @@ namespace x9View
 		public static Validator IsValid_TTTTAAAAC_or_TTTTT_FFF		= new Validator(Validate_TTTTAAAAC, "^(\\d{9})|(\\d{5}-\\d{3})$",  true, true, "TTTTAAAAC or TTTTT-FFF (see specification)");
 		public static Validator IsValid_RoutingNumber_US			= new Validator(Validate_TTTTAAAAC, "^(\\d{9})|(\\d{5}-\\d{3})|(\\d{4}-\\d{4})|( \\d{8})$", false, true, "TTTTAAAAC, TTTTT-FFF, TTTT-AAAA, or bTTTTAAAA (see specification)"); 
 		public static Validator IsValid_00000SXXX					= new Validator("^00000((100[1-46])|(101[06])|1039|1219|1815|([1-3]177)|([0972]869))$", false, true, "00000SXXX (see specification)");
-		public static Validator IsValid_000RRSDDD					= new Validator("^000[01-379]0(100[1-46])|(101[06])|1039|1219|1815|([1-3]177)|([0972]869)$",false, true, "000RRSDD (see specification)");
+		public static Validator IsValid_000RRSDDD					= new Validator("^000[01-379]0((100[1-46])|(101[06])|1039|1219|1815|([1-3]177)|([0972]869))$",false, true, "000RRSDD (see specification)");
 		public static Validator IsValid_RoutingNumber_Wachovia		= new Validator("^\\d{4}-\\d{4}$", false, true, "NNNN-NNNN, where N is any digit between 0 and 9");
 		public static Validator IsValid_ReturnReason_937			= new Validator("^[A-Xa-x]$",     false, true, "A - X");
 		public static Validator IsValid_ReturnReason_180			= new Validator("^([A-Za-z1-9] )|(0[1-9])|(9[A-Za-z0-9])|(1[0-69])|(2[0-8])|(3[1-6])|(4[1-3])|50|(7[0-24-9])|80$", false, true, "A - Z, 1 - 9, 2 - 16, 19 - 28, 31 - 36, 41 - 43, 50, 70 - 72, 74 - 80, or 9x where x is 0 - 9 or A - Z");
@@ -229,7 +229,7 @@ namespace x9View
 		public static Validator IsValid_EndorsementReturnReason_CDN	= new Validator("^01|17|33|34|51$", false, true, "1, 17, 33, 34 or 51");
 		public static Validator IsValid_ItemSequenceNumber_CDN		= new Validator("^[0-9]*   $",     false, true, "0 - 9");
 		public static Validator IsValid_ItemSequenceNumber_UCD		= new Validator("^[0-9]+ *$",      false, true, "numeric, non blank");
-		public static Validator IsValid_ItemSequenceNumber_FRB		= new Validator("^([0-9]+)|(\\*+) *$", false, true, "numeric, non blank with '*' for questionable data");
+		public static Validator IsValid_ItemSequenceNumber_FRB		= new Validator("^(([0-9]+)|(\\*+)) *$", false, true, "numeric, non blank with '*' for questionable data");
 		public static Validator IsValid_Version_937					= new Validator("^03$", false, "^13$", false, true, "03 or 13");
 		public static Validator IsValid_Version_Wachovia			= new Validator("^03$",            false, true, "03");
 		public static Validator IsValid_Version_180					= new Validator("^20$",            false, true, "20");
@@ -282,7 +282,7 @@ namespace x9View
 		public static Validator IsValid_RecordFormat_001            = new Validator("^001$", false, true, "001");
 		public static Validator IsValid_RecordFormat_002            = new Validator("^002$", false, true, "002");
 		public static Validator IsValid_CountryCode_US              = new Validator("^[Uu][Ss]$", false, true, "US");
-		public static Validator IsValid_OnUs_CDN                    = new Validator("^ *([0-9-* ]*[0-9-*])|( )/\\d{0,4}$", true, true, "(see specification)");
+		public static Validator IsValid_OnUs_CDN                    = new Validator("^ *(([0-9-* ]*[0-9-*])|( ))/\\d{0,4}$", true, true, "(see specification)");
 		public static Validator IsValid_ArchiveType_US				= new Validator("^[A-Ia-i]$", false, true, "A - I");
 		public static Validator IsValid_ConversionIndicator_US		= new Validator("^[0-8]$", false, true, "0 - 8");
 		public static Validator IsValid_CorrectionIndicator_US		= new Validator("^[0-4]$", false, true, "0 - 4");

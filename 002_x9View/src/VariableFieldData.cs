@@ -330,6 +330,7 @@ namespace x9View
                 }
                 catch (System.Exception)
                 {
+                    return;
                 }
 
                 long.TryParse(m_lengthField.Text, out lenField);

@@ -22,7 +22,7 @@ namespace x9View
 				components.Add(recList[idx++]);
 			}
 
-			parseContext.RecordsProcessed = idx+1;
+			parseContext.RecordsProcessed = idx;
 		}
 
 		public override bool IsDeleted

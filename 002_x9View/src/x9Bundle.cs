@@ -212,7 +212,7 @@ namespace x9View
 				}
 			}
 
-			parseContext.RecordsProcessed = idx+1;
+			parseContext.RecordsProcessed = idx;
 		}
 
 		public override bool IsDeleted

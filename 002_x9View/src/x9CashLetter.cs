@@ -562,8 +562,9 @@ namespace x9View
 					}
 				}
 			}
-			catch
+			catch (Exception e)
 			{
+				Log.LogException(e);
 			}
 
 			// Reached when the records ran out or parsing threw. A generated control record is
@@ -601,7 +602,7 @@ namespace x9View
 				}
 			}
 
-			parseContext.RecordsProcessed = idx+1;
+			parseContext.RecordsProcessed = idx;
 		}
 
 		public override bool IsDeleted 

@@ -218,9 +218,8 @@ namespace x9View
 				debitAmountUsed = 0;
 			}
 
-			// idx already points past the last consumed record, so this counts that record as
-			// processed.
-			parseContext.RecordsProcessed = idx+1;
+			// idx already points past the last consumed record, so it is the count processed.
+			parseContext.RecordsProcessed = idx;
 		}
 
 		public override bool IsDeleted 

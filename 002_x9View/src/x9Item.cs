@@ -163,7 +163,7 @@ namespace x9View
 
 			amountUsed = this.AmountValue;
 
-			parseContext.RecordsProcessed = idx+1;
+			parseContext.RecordsProcessed = idx;
 		}
 
 		/// <summary>

@@ -81,6 +81,8 @@ namespace x9View.Tests
 			Assert.Equal(eObjectState.Error, Validator.IsValid_Version_937.Check(null, "20"));
 			Assert.Equal(eObjectState.Valid, Validator.IsValid_TTTTAAAAC.Check(null, "123456780"));
 			Assert.Equal(eObjectState.Error, Validator.IsValid_TTTTAAAAC.Check(null, "123456781"));
+			Assert.Equal(eObjectState.Valid, Validator.IsValid_TTTTAAAAC_or_TTTTT_FFF.Check(null, "12345-678"));
+			Assert.Equal(eObjectState.Valid, Validator.IsValid_RoutingNumber_US.Check(null, " 12345678"));
 			Assert.Equal(eObjectState.Error, Validator.IsValidDate("19921231", 0, 0));
 			Assert.Equal(eObjectState.Error, Validator.IsValidDate(DateTime.Now.AddDays(10).ToString("yyyyMMdd"), 5, 5));
 		}
