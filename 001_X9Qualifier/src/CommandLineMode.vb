@@ -222,36 +222,25 @@ Friend Class CommandLineMode
     ''' exception during the command.
     ''' </summary>
     Public Sub F_RunCommandLineMode()
-        Dim objAppDomain As AppDomain
         'Get command line arguments - Store in c[]
         Dim c As Array = System.Environment.GetCommandLineArgs()
         Dim mes As String = ""
         Dim argCmd As String = ""
         Dim argSource As String = ""
         Dim argDestination As String = ""
-        Dim argReportFile As String = ""
-        Dim argPickFile As String = ""
-        Dim argAnalysisFile As String = ""
         Dim argResultsDirectory As String = ""
         Dim argSourceDir As String = ""
-        Dim argFirstParam As String = c.GetValue(1)
         Dim argPickFilePath As String = ""
         Dim argFileIn As String
         Dim argInputReportPath As String
         Dim argInputAnalysisPath As String
         Dim argDestPath As String
-        Dim filepath As String
         Dim subdir As String
-        Dim fname As String
         Dim logfilenamesource As String
         Dim logfilenamedest As String
         Dim v930Qualifier As String = ""
-        Dim argAlternateINI As String
         Dim c_param_length As Integer
-        Dim argTestMicrUpsideDown As Integer = 0
-        Dim argTestAllItems As Integer = 0
         Dim argTestMicr As Integer = 0
-        Dim argFrontTiffCorners As Integer = 0
         Dim argWorkingDirSet As Boolean = False
         Dim argResultsDirSet As Boolean = False
         Dim argD As Boolean = False
@@ -260,7 +249,6 @@ Friend Class CommandLineMode
         Dim x As Integer
         Dim qp As String
         Dim returncode As Integer = 0
-        Dim argError As String
         Dim argVersionMajor As Integer
         Dim argVersionMinor As Integer
         Dim argCorrectorName As Integer
@@ -770,10 +758,7 @@ Friend Class CommandLineMode
             Dim RecordTypeVal As Integer
 
             Dim argVersion As String = ""
-            Dim argLogFolder As String
-            Dim argReportFile2 As String
             Dim argDestination2 As String = ""
-            Dim argType As Integer
             Dim bytOrder As Integer
             Dim dataTypeinOpFile As Integer
             Dim encodeTypeinOpFile As Integer
@@ -918,10 +903,6 @@ Friend Class CommandLineMode
             'The program supports 16k max image size for 400dpi color images, but only <= 140,000 compressed file size for legal operation.
 
             'If compressed size = 140,000 bytes, at 5:1 compress 700k bytes; at 20:1 compressed 2.8 MB... (gray/color image massively larger)
-            'Set x9qobj.ConvertOptions = ConvertOptionsValue. used in later function calls
-            'Build the options here with binary 'bitwise' OR settings
-            ConvertOptionsValue = 0
-            ConvertOptionsV2 = 0
 
             If cl_B_OpValidEOFB Then
                 ConvertOptionsValue += TTP_NOTEOFB
@@ -1211,7 +1192,6 @@ Friend Class CommandLineMode
                             If (ConvertOptionsValue And TTP_EXCHANGENOTBALANCED) > 0 Then
                                 If TestFileProblemCount = 0 Then
                                     TestFileProblemCount = 1
-                                    mes = Format(returncode, "g")
                                     mes = "Fail - file is not balanced."
                                     mes = mes + Format(TestFileProblemCount, "g")
                                     mes = mes + argCmd + " Report" + vbCrLf
@@ -1235,7 +1215,6 @@ Friend Class CommandLineMode
                             If (ConvertOptionsValue And TTP_FILETYPE) > 0 Then
                                 If TestFileProblemCount = 0 Then
                                     TestFileProblemCount = 1
-                                    mes = Format(returncode, "g")
                                     mes = "Fail - File is wrong type."
                                     mes = mes + Format(TestFileProblemCount, "g")
                                     mes = mes + argCmd + " Report" + vbCrLf
