@@ -44,8 +44,7 @@ namespace x9View
                     objXmlDoc.XmlResolver = null;
                     objXmlDoc.Load(path);
                 }
-            } catch (Exception e) {
-                string s = e.Message;
+            } catch (Exception) {
                 // A file that cannot be parsed is treated the same as an absent one.
                 objXmlDoc = null;
             }
@@ -108,8 +107,7 @@ namespace x9View
                     // fails to load leaves the default image in place.
                     string path = Path.Combine(AppSettings.GetAppPath(), sVal);
                     retImage = Image.FromFile(path);
-                } catch (Exception e) {
-                    string s = e.Message;
+                } catch (Exception) {
                 }
             }
             return retImage;

@@ -195,7 +195,7 @@ namespace x9View
             // Indexed by the numeric StandardsVersion value, so this size must cover the largest
             // StandardsVersion value in use. Each inner array is indexed by physical slot and must
             // match the length of the layout that version uses: 7 for 937 and UCD, 9 for 180.
-            isValidated = new int[11][];
+            isValidated = new int[(int)StandardsVersion.Count][];
 
             // Null validations
             isValidated[(int)StandardsVersion.Unsupported] = new int[0];

@@ -86,17 +86,17 @@ namespace x9View
 		/// </summary>
 		private static int[][] isValidated = new int[][]
 					{
-						/* Invalid        */ new int[]{},
-						/* UCD	          */ new int[]{2,2,2,2,1,1,1,1},
-						/* UCD_FRB        */ new int[]{2,2,2,2,2,1,1,2,2},
-						/* UCD_Viewpointe */ new int[]{2,2,2,2,2,1,1,2,2},
-						/* UCD_Endpoint   */ new int[]{2,2,2,2,1,1,1,1},
-						/* UCD_SVPCO      */ new int[]{2,2,2,2,1,1,1,1},
-						/* ECI            */ new int[]{2,2,2,2,2,0,0,0},
-						/* ECP            */ new int[]{2,2,2,2,0,0,0,0},
-						/* Normal_937     */ new int[]{2,2,2,2,2,0,0,0},
-						/* Normal_180     */ new int[]{2,2,2,2,2,0,0,0},
-						/* Wachovia_937   */ new int[]{0,2,2,2,2,0,0,0},
+						/* Unsupported            */ new int[]{},
+						/* Normal_937             */ new int[]{2,2,2,2,1,1,1,1},
+						/* Canadian_180           */ new int[]{2,2,2,2,2,1,1,2,2},
+						/* Normal_180             */ new int[]{2,2,2,2,2,1,1,2,2},
+						/* Wachovia_937_with61    */ new int[]{2,2,2,2,1,1,1,1},
+						/* Wachovia_937_without61 */ new int[]{2,2,2,2,1,1,1,1},
+						/* UCD                    */ new int[]{2,2,2,2,2,0,0,0},
+						/* UCD_FRB                */ new int[]{2,2,2,2,0,0,0,0},
+						/* UCD_Viewpointe         */ new int[]{2,2,2,2,2,0,0,0},
+						/* UCD_Endpoint           */ new int[]{2,2,2,2,2,0,0,0},
+						/* UCD_SVPCO              */ new int[]{0,2,2,2,2,0,0,0},
 					};
 
 		#region fields

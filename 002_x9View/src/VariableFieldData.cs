@@ -60,7 +60,7 @@ namespace x9View
                         {
                             array = new byte[Length];
                             stream.Position = Offset;
-                            int cb = stream.Read(array, 0, (int)Length);
+                            stream.Read(array, 0, (int)Length);
                         }
 				    }
 				    catch(Exception ex)
@@ -190,7 +190,7 @@ namespace x9View
             {
                 s = m_field.Text;
                 bool b = true;
-                bool noLength = false;
+                bool fileFound = false;
                 bool accessDenied = false;
                 bool pathTooLong = false;
                 try
@@ -204,7 +204,7 @@ namespace x9View
 
                     else
                     {
-                        noLength = true;
+                        fileFound = true;
                         if (fi.Length != len)
                         {
                             messages.Add(LogMessage.InvalidFileLength);
@@ -242,7 +242,7 @@ namespace x9View
                     messages.Add(LogMessage.InvalidPath);
                     b = false;
                 }
-                if (!noLength && (len != 0))
+                if (!fileFound && (len != 0))
                 {
                     messages.Add(LogMessage.InvalidLength);
                     b = false;

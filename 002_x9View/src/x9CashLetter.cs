@@ -249,9 +249,9 @@ namespace x9View
 
 						// A bundle sequence number that cannot be parsed is treated as 0, so it
 						// will not match any positive index.
-						int num;
-						int.TryParse(((Record20)bun.Header).BundleSequenceNumber, out num);
-						if (bun.Index != num)
+						int sequenceNumber;
+						int.TryParse(((Record20)bun.Header).BundleSequenceNumber, out sequenceNumber);
+						if (bun.Index != sequenceNumber)
 						{
 							analyzeContext.LogObjectAnalyzeError(this, LogMessage.BadBundleSequence, false);
 							bun.AnalyzeState = eObjectState.Error;
@@ -266,8 +266,7 @@ namespace x9View
 					// totals are not allowed, and with "N" every other component is flagged.
 					x9Obj throwObj = null;
 
-					Record10 rec10 = (Record10)this.Header;
-					string docType = rec10.CashLetterRecordTypeIndicator;
+					string recordTypeIndicator = CashLetterHeader.CashLetterRecordTypeIndicator;
 					ArrayList bundleKeys = new ArrayList();
 
 					foreach (x9EnumerableObject eObj in this.components)
@@ -275,7 +274,7 @@ namespace x9View
 						x9Obj tst = eObj as x9Obj;
 						if (tst != null)
 						{
-							switch (docType)
+							switch (recordTypeIndicator)
 							{
 								case "I":
 								{

@@ -123,8 +123,6 @@ namespace x9View
 			Header = recList[idx++];
 			calcRecordsInItem++;
 
-			string ext = ((Record61)detail).ExternalProcessingCode;
-
 			BaseRecord record;
 
 			bool rollback = false;
